@@ -115,10 +115,11 @@ Public Class PhoneButton
 
 
 	''' <summary>
-	''' Appends without redrawing, so new digits appear at the next ReDraw.
+	''' Appends the digits and redraws, so they show at once.
 	''' </summary>
 	Public Sub AddDialed(ByVal value As [String])
 	  fDialed += value
+	  ReDraw()
 	End Sub
 
 #End Region
