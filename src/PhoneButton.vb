@@ -220,8 +220,10 @@ Public Class PhoneButton
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
-        e.Graphics.FillRectangle(New SolidBrush(BackColor), ClientRectangle)
-        e.Graphics.DrawString(Text, Font, New SolidBrush(ForeColor), ClientRectangle)
+        Using backBrush As New SolidBrush(BackColor), foreBrush As New SolidBrush(ForeColor)
+            e.Graphics.FillRectangle(backBrush, ClientRectangle)
+            e.Graphics.DrawString(Text, Font, foreBrush, ClientRectangle)
+        End Using
     End Sub
 
 End Class
