@@ -25,7 +25,7 @@ Public Class MainForm
         CIDR_RegisterEvent(fCallback, -1)
     End Sub
 
-    Private Function PhoneLine(ByVal id As Integer) As PhoneButton
+    Friend Function PhoneLine(ByVal id As Integer) As PhoneButton
         Return pnlLines.Controls("PhoneLine" & id)
     End Function
 

@@ -11,10 +11,6 @@ Public Class MainFormTests
         Return form
     End Function
 
-    Private Shared Function PhoneLine(ByVal form As MainForm, ByVal id As Integer) As PhoneButton
-        Return form.pnlLines.Controls("PhoneLine" & id)
-    End Function
-
     ' Runs the window's messages until done returns True or the seconds have passed.
     Private Shared Sub Pump(ByVal seconds As Double, Optional ByVal done As Func(Of Boolean) = Nothing)
         Dim deadline As DateTime = DateTime.Now.AddSeconds(seconds)
@@ -29,7 +25,7 @@ Public Class MainFormTests
         Using form As MainForm = Open("3")
             Assert.StartsWith("POS_CIDR", form.Text)
             Assert.Equal(3, form.pnlLines.Controls.Count)
-            Assert.StartsWith("Unknown" & vbCrLf & "Recording: No", PhoneLine(form, 3).Text)
+            Assert.StartsWith("Unknown" & vbCrLf & "Recording: No", form.PhoneLine(3).Text)
             Assert.Equal(3D, form.numLine.Maximum)
         End Using
     End Sub
@@ -50,13 +46,13 @@ Public Class MainFormTests
         IO.File.WriteAllLines(events, New String() {"1 HookOff", "1 Dialed:555", "1 Dialed:12", "2 Ring",
             "2 CallerID:5551234", "9 Ring", "2 Bogus", "2 CallerID", "3 Recording:Yes", "3 Playing:Yes"})
         Using form As MainForm = Open("3", events)
-            Pump(5, Function() PhoneLine(form, 3).Playing)
-            Assert.Equal(PhoneState.HookOff, PhoneLine(form, 1).State)
-            Assert.Contains("55512", PhoneLine(form, 1).Text)
-            Assert.Equal(PhoneState.Ring, PhoneLine(form, 2).State)
-            Assert.Equal("5551234", PhoneLine(form, 2).CallerID)
-            Assert.True(PhoneLine(form, 3).Recording)
-            Assert.True(PhoneLine(form, 3).Playing)
+            Pump(5, Function() form.PhoneLine(3).Playing)
+            Assert.Equal(PhoneState.HookOff, form.PhoneLine(1).State)
+            Assert.Contains("55512", form.PhoneLine(1).Text)
+            Assert.Equal(PhoneState.Ring, form.PhoneLine(2).State)
+            Assert.Equal("5551234", form.PhoneLine(2).CallerID)
+            Assert.True(form.PhoneLine(3).Recording)
+            Assert.True(form.PhoneLine(3).Playing)
         End Using
     End Sub
 
@@ -69,12 +65,12 @@ Public Class MainFormTests
             form.txtFile.Text = fileName
             form.btnRecord.PerformClick()
             Assert.True(IO.File.Exists(fileName))
-            Assert.True(PhoneLine(form, 2).Recording)
-            Assert.False(PhoneLine(form, 1).Recording)
+            Assert.True(form.PhoneLine(2).Recording)
+            Assert.False(form.PhoneLine(1).Recording)
 
             form.txtFile.Text = ""
             form.btnRecord.PerformClick()
-            Assert.False(PhoneLine(form, 2).Recording)
+            Assert.False(form.PhoneLine(2).Recording)
         End Using
     End Sub
 
@@ -83,8 +79,8 @@ Public Class MainFormTests
         Using form As MainForm = Open("2")
             form.numLine.Value = 2
             form.btnPlay.PerformClick()
-            Assert.True(PhoneLine(form, 2).Playing)
-            Assert.False(PhoneLine(form, 1).Playing)
+            Assert.True(form.PhoneLine(2).Playing)
+            Assert.False(form.PhoneLine(1).Playing)
         End Using
     End Sub
 
