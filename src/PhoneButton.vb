@@ -179,27 +179,21 @@ Public Class PhoneButton
         Select Case fState
             Case PhoneState.NoDevice
                 s = "No Device" & vbCrLf
-                Exit Select
 
             Case PhoneState.NoLine
                 s = "No Line" & vbCrLf
-                Exit Select
 
             Case PhoneState.HookOff
                 s = "Hook Off" & vbCrLf
-                Exit Select
 
             Case PhoneState.HookOn
                 s = "Hook On" & vbCrLf
-                Exit Select
 
             Case PhoneState.Ring
                 s = "Ring" & vbCrLf
-                Exit Select
 
             Case Else
                 s = "Unknown" & vbCrLf
-                Exit Select
         End Select
         If (fRecording) Then
             s = s & "Recording: Yes" & vbCrLf
