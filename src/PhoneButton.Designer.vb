@@ -4,7 +4,7 @@ Partial Class PhoneButton
 
 	'PhoneButton overrides dispose to clean up the component list.
 	<System.Diagnostics.DebuggerNonUserCode()> _
-	Protected Overrides Sub Dispose( disposing As  [Boolean]  ) 
+	Protected Overrides Sub Dispose( disposing As  Boolean  ) 
 		Try 
 			If disposing Then
 				If Not (components Is Nothing) Then

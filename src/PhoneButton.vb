@@ -56,13 +56,13 @@ Public Class PhoneButton
     ''' <summary>
     ''' Boolean-valued Property Recording
     ''' </summary>
-	Public Property Recording() As [Boolean]
+	Public Property Recording() As Boolean
 
 		Get
 			Return fRecording
 		End Get
 
-		Set(Value As [Boolean])
+		Set(Value As Boolean)
 			If Value = fRecording Then
 				Return
 			End If
@@ -70,18 +70,18 @@ Public Class PhoneButton
 			ReDraw()
 		End Set
 	End Property
-	Private fRecording As [Boolean]
+	Private fRecording As Boolean
 
     ''' <summary>
     ''' Boolean-valued Property Playing
     ''' </summary>
-	Public Property Playing() As [Boolean]
+	Public Property Playing() As Boolean
 
 		Get
 			Return fPlaying
 		End Get
 
-		Set(Value As [Boolean])
+		Set(Value As Boolean)
 			If Value = fPlaying Then
 				Return
 			End If
@@ -89,18 +89,18 @@ Public Class PhoneButton
 			ReDraw()
 		End Set
 	End Property
-	Private fPlaying As [Boolean]
+	Private fPlaying As Boolean
 
     ''' <summary>
     ''' String-valued Property CallerID
     ''' </summary>
-	Public Property CallerID() As [String]
+	Public Property CallerID() As String
 
 		Get
 			Return fCallerID
 		End Get
 
-		Set(ByVal value As [String])
+		Set(ByVal value As String)
 			If value = fCallerID Then
 				Return
 			End If
@@ -111,13 +111,13 @@ Public Class PhoneButton
 			ReDraw()
 		End Set
 	End Property
-	Private fCallerID As [String]
+	Private fCallerID As String
 
 
 	''' <summary>
 	''' Appends the digits and redraws, so they show at once.
 	''' </summary>
-	Public Sub AddDialed(ByVal value As [String])
+	Public Sub AddDialed(ByVal value As String)
 	  fDialed += value
 	  ReDraw()
 	End Sub
@@ -142,7 +142,7 @@ Public Class PhoneButton
 
     Private fTimerRing As Timer
     Private fTimerCallerID As Timer
-    Private fDialed As [String]
+    Private fDialed As String
 
     ''' <summary>
     ''' Fields are set directly rather than through the properties because the timers do not exist
